@@ -32,7 +32,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub AssignCommandAction()
-        If Strings.Right(Me.txtFileName.Text, 12) = ".VELDEVEX.PDA.ENC" Then
+        If Strings.Right(Me.txtFileName.Text, 17) = ".VELDEVEX.PDA.ENC" Then
             Me.cmdAction.Text = "Unlock"
             Me.cmdAction.Enabled = True
         ElseIf Me.txtFileName.Text = "" Then
@@ -67,7 +67,7 @@ Partial Public Class MainForm
             oFileStream.Close()
 
             If Me.cmdAction.Text = "Unlock" Then
-                FileOutput = Strings.Left(FilePath, FilePath.Length - 12)
+                FileOutput = Strings.Left(FilePath, FilePath.Length - 17)
 
                 Dim DecryptedBytes() As Byte = ZalteVoLIB.Decrypt(Me.txtPassword.Text, oFileBytes)
 
