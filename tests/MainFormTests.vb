@@ -1,11 +1,20 @@
 Public Class MainFormTests
+    Implements IDisposable
     Private Const Suffix As String = ".VELDEVEX.PDA.ENC"
     Private Const ErrorTitle As String = "VELDEVEX File Crypto"
 
-    Private Shared Function TempFile(ByVal text As String) As String
-        Dim path As String = IO.Path.GetTempFileName()
-        File.WriteAllText(path, text)
-        Return path
+    ' A folder of the test's own, with no images in it: Mono's file dialog makes thumbnails of the
+    ' images in the folder it opens on a thread that can deadlock with the dialog's closing.
+    Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Folder, True)
+    End Sub
+
+    Private Function TempFile(ByVal name As String, ByVal text As String) As String
+        Dim file As String = Path.Combine(Folder, name)
+        IO.File.WriteAllText(file, text)
+        Return file
     End Function
 
     ' Picks a file with Browse and clicks the action button; returns the title of the box shown.
@@ -32,20 +41,18 @@ Public Class MainFormTests
     Public Sub BrowseSetsTheActionFromTheChosenName()
         Using form As New MainForm
             form.Show()
+            form.OpenFileDialog1.InitialDirectory = Folder
             CloseDialog(AddressOf form.cmdBrowse.PerformClick)
             Assert.Equal("", form.txtFileName.Text)
             Assert.Equal("", form.cmdAction.Text)
             Assert.False(form.cmdAction.Enabled)
 
             For Each pair In {({"plain.txt", "Lock"}), ({"plain.txt" & Suffix, "Unlock"})}
-                Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), pair(0))
-                File.WriteAllText(path, "x")
-                form.OpenFileDialog1.FileName = path
+                form.OpenFileDialog1.FileName = TempFile(pair(0), "x")
                 Assert.Equal("Open", CloseDialog(AddressOf form.cmdBrowse.PerformClick, True))
-                Assert.Equal(path, form.txtFileName.Text)
+                Assert.Equal(form.OpenFileDialog1.FileName, form.txtFileName.Text)
                 Assert.Equal(pair(1), form.cmdAction.Text)
                 Assert.True(form.cmdAction.Enabled)
-                File.Delete(path)
             Next
         End Using
     End Sub
@@ -76,15 +83,13 @@ Public Class MainFormTests
         Using form As New MainForm
             form.Show()
             For Each keep As Boolean In {False, True}
-                Dim path As String = TempFile("some text to lock")
+                Dim path As String = TempFile(keep & ".txt", "some text to lock")
                 form.chkKeepFile.Checked = keep
                 Assert.Equal("", Act(form, path, "secret"))
                 Dim locked As Byte() = File.ReadAllBytes(path & Suffix)
                 Assert.Equal(24, locked.Length)
                 Assert.NotEqual(Text.Encoding.ASCII.GetBytes("some text to lock"), locked)
                 Assert.Equal(keep, File.Exists(path))
-                File.Delete(path)
-                File.Delete(path & Suffix)
             Next
         End Using
     End Sub
@@ -94,15 +99,13 @@ Public Class MainFormTests
         Using form As New MainForm
             form.Show()
             For Each keep As Boolean In {False, True}
-                Dim path As String = TempFile("some text to lock")
+                Dim path As String = TempFile(keep & ".txt", "some text to lock")
                 form.chkKeepFile.Checked = False
                 Act(form, path, "secret")
                 form.chkKeepFile.Checked = keep
                 Assert.Equal("", Act(form, path & Suffix, "secret"))
                 Assert.Equal("some text to lock", File.ReadAllText(path))
                 Assert.Equal(keep, File.Exists(path & Suffix))
-                File.Delete(path)
-                File.Delete(path & Suffix)
             Next
         End Using
     End Sub
@@ -111,12 +114,11 @@ Public Class MainFormTests
     Public Sub UnlockWithTheWrongPasswordShowsTheErrorAndDeletesNothing()
         Using form As New MainForm
             form.Show()
-            Dim path As String = TempFile("some text to lock")
+            Dim path As String = TempFile("plain.txt", "some text to lock")
             Act(form, path, "secret")
             Assert.Equal(ErrorTitle, Act(form, path & Suffix, "wrong"))
             Assert.False(File.Exists(path))
             Assert.True(File.Exists(path & Suffix))
-            File.Delete(path & Suffix)
         End Using
     End Sub
 End Class
