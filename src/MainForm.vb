@@ -29,6 +29,7 @@ Partial Public Class MainForm
     Private Sub cmdAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAbout.Click
         Dim mySplash As New Splash
         mySplash.ShowDialog()
+        mySplash.Dispose()
     End Sub
 
     Private Sub AssignCommandAction()
@@ -55,11 +56,12 @@ Partial Public Class MainForm
         ' box may have been edited since Browse.
         AssignCommandAction()
         Dim FilePath As String = Me.txtFileName.Text
-        Dim oFileStream As New FileStream(FilePath, FileMode.Open, FileAccess.Read)
-        ' The buffer holds the whole file in memory. An empty file gives a zero-length array.
-        Dim oFileBytes(oFileStream.Length - 1) As Byte
+        Dim oFileStream As FileStream = Nothing
         Dim FileOutput As String
         Try
+            oFileStream = New FileStream(FilePath, FileMode.Open, FileAccess.Read)
+            ' The buffer holds the whole file in memory. An empty file gives a zero-length array.
+            Dim oFileBytes(oFileStream.Length - 1) As Byte
             'read file bytes
             oFileStream.Read(oFileBytes, 0, oFileStream.Length)
 
@@ -113,7 +115,7 @@ Partial Public Class MainForm
         Finally
             ' Once a branch has opened its output file, oFileStream points to that stream, so this
             ' close also flushes the written bytes.
-            oFileStream.Close()
+            If oFileStream IsNot Nothing Then oFileStream.Close()
         End Try
     End Sub
 

@@ -82,6 +82,8 @@ Public Class MainFormTests
     Public Sub LockWritesTheLockedFileAndRemovesTheSourceUnlessKept()
         Using form As New MainForm
             form.Show()
+            form.txtFileName.Text = IO.Path.Combine(Folder, "missing.txt") ' typed, not browsed
+            Assert.Equal(ErrorTitle, CloseDialog(AddressOf form.cmdAction.PerformClick))
             For Each keep As Boolean In {False, True}
                 Dim path As String = TempFile(keep & ".txt", "some text to lock")
                 form.chkKeepFile.Checked = keep
