@@ -80,7 +80,7 @@ Public Class ZalteVoLIB
         Dim bufferLen As Integer
         Dim sourceLen As Integer
         Try
-            If Not WinApi.CryptAcquireContext(hCryptProv, Nothing, ZalteVoLIB.WinApi.MS_DEF_PROV, ZalteVoLIB.WinApi.PROV_RSA_FULL, ZalteVoLIB.WinApi.CRYPT_VERIFYCONTEXT) Then
+            If Not WinApi.CryptAcquireContext(hCryptProv, Nothing, WinApi.MS_DEF_PROV, WinApi.PROV_RSA_FULL, WinApi.CRYPT_VERIFYCONTEXT) Then
                 Failed("CryptAcquireContext")
             End If
             hKey = GetCryptoKey(hCryptProv, passphrase)
@@ -113,13 +113,13 @@ Public Class ZalteVoLIB
 
 #Region "Decrypt"
     Public Shared Function Decrypt(ByVal passphrase As String, ByVal data As Byte()) As Byte()
-        Dim decrypted As Byte(), workingData As Byte() = CType(data.Clone(), Byte())
-        decrypted = Nothing
+        Dim decrypted As Byte() = Nothing
+        Dim workingData As Byte() = CType(data.Clone(), Byte())
         Dim hCryptProv As IntPtr = IntPtr.Zero
         Dim hKey As IntPtr = IntPtr.Zero
         Dim bufferLen As Integer = workingData.Length
         Try
-            If Not WinApi.CryptAcquireContext(hCryptProv, Nothing, ZalteVoLIB.WinApi.MS_DEF_PROV, ZalteVoLIB.WinApi.PROV_RSA_FULL, ZalteVoLIB.WinApi.CRYPT_VERIFYCONTEXT) Then
+            If Not WinApi.CryptAcquireContext(hCryptProv, Nothing, WinApi.MS_DEF_PROV, WinApi.PROV_RSA_FULL, WinApi.CRYPT_VERIFYCONTEXT) Then
                 Failed("CryptAcquireContext")
             End If
             hKey = GetCryptoKey(hCryptProv, passphrase)
@@ -145,17 +145,17 @@ Public Class ZalteVoLIB
 
 #Region "GetCryptoKey"
     Private Shared Function GetCryptoKey(ByVal hProv As IntPtr, ByVal passphrase As String) As IntPtr
-        Dim key, hHash As IntPtr : hHash = IntPtr.Zero
-        key = IntPtr.Zero
+        Dim hHash As IntPtr = IntPtr.Zero
+        Dim key As IntPtr = IntPtr.Zero
         Try
-            If Not WinApi.CryptCreateHash(hProv, ZalteVoLIB.WinApi.CALG_MD5, IntPtr.Zero, 0, hHash) Then
+            If Not WinApi.CryptCreateHash(hProv, WinApi.CALG_MD5, IntPtr.Zero, 0, hHash) Then
                 Failed("CryptCreateHash")
             End If
             Dim data As Byte() = Encoding.ASCII.GetBytes(passphrase)
             If Not WinApi.CryptHashData(hHash, data, data.Length, 0) Then
                 Failed("CryptHashData")
             End If
-            If Not WinApi.CryptDeriveKey(hProv, ZalteVoLIB.WinApi.CALG_RC2, hHash, 1, key) Then
+            If Not WinApi.CryptDeriveKey(hProv, WinApi.CALG_RC2, hHash, WinApi.CRYPT_EXPORTABLE, key) Then
                 Failed("CryptDeriveKey")
             End If
         Finally
@@ -172,7 +172,7 @@ Public Class ZalteVoLIB
         Dim errCode As Integer = WinApi.GetLastError()
         Dim msg As New StringBuilder(500)
         Try
-            WinApi.FormatMessage(ZalteVoLIB.WinApi.FORMAT_MESSAGE_FROM_SYSTEM, Nothing, errCode, 0, msg, msg.Capacity, Nothing)
+            WinApi.FormatMessage(WinApi.FORMAT_MESSAGE_FROM_SYSTEM, Nothing, errCode, 0, msg, msg.Capacity, Nothing)
         Catch
             msg.Append("N/A.")
         End Try
