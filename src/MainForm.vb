@@ -122,12 +122,12 @@ Partial Public Class MainForm
     ''' <summary>
     ''' The on-screen keyboard is shown only while the password box has focus.
     ''' </summary>
-    Private Sub txtControl_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPassword.GotFocus
+    Private Sub txtPassword_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPassword.GotFocus
         InputPanel1.Enabled = True
 
     End Sub
 
-    Private Sub txtControl_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPassword.LostFocus
+    Private Sub txtPassword_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPassword.LostFocus
         InputPanel1.Enabled = False
     End Sub
 
